@@ -31,7 +31,6 @@
         Me.CausesValidation = False
         Me.ClientSize = New System.Drawing.Size(186, 60)
         Me.ControlBox = False
-        Me.Enabled = False
         Me.Location = New System.Drawing.Point(-300, -200)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -41,7 +40,6 @@
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "CloseApp"
-        Me.WindowState = System.Windows.Forms.FormWindowState.Minimized
         Me.ResumeLayout(False)
 
     End Sub
