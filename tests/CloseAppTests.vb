@@ -36,7 +36,7 @@ Public Class CloseAppTests
     End Sub
 
     <Fact>
-    Public Sub ClosesTheNamedWindowsAndSkipsEmptyArguments()
+    Public Sub ClosesTheNamedWindowsAndLeavesTheOthers()
         Dim alpha = OpenWindow("Alpha"), beta = OpenWindow("Beta"), gamma = OpenWindow("Gamma")
         RunCloseApp("Alpha """" Beta")
         Assert.True(alpha.WaitForExit(5000))
