@@ -8,11 +8,22 @@
 #define GW_CHILD 5
 #define WM_CLOSE 0x10
 
+static Display *dpy;
+static XErrorHandler other_errors;
+
+/* A window can go away while it is walked or closed; user32 then just fails the call, so errors
+   on this connection are dropped instead of reaching Mono's handler, which prints them. */
+static int drop_own_errors(Display *d, XErrorEvent *error)
+{
+    return d == dpy ? 0 : other_errors(d, error);
+}
+
 static Display *display(void)
 {
-    static Display *dpy;
-    if (!dpy)
+    if (!dpy) {
         dpy = XOpenDisplay(NULL);
+        other_errors = XSetErrorHandler(drop_own_errors);
+    }
     return dpy;
 }
 
